@@ -12,6 +12,7 @@ Namespace ASP
     <CompilerGlobalScope()>
     Public Class admin_backups_backupnow_aspx
         Inherits Global.admin_backups_backupnow
+        Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared __initialized As Boolean
         Private Shared __fileDependencies As Object
@@ -535,7 +536,6 @@ Namespace ASP
             ctrl.Height = New Unit(295.0, UnitType.Pixel)
             ctrl.TextMode = TextBoxMode.MultiLine
             ctrl.Rows = 14
-            ctrl.ValidateRequestMode = ValidateRequestMode.Disabled
             DirectCast(ctrl, IAttributeAccessor).SetAttribute("style", "line-height: 20px;")
             Me.__PageInspector_SetTraceData(New Object() {ctrl, Nothing, 7969, 180, False})
             Return ctrl

@@ -1,0 +1,24 @@
+/* Stand-in for LogonUser of the Windows advapi32 library, which Mono cannot find on Linux. It checks
+   the name and password against this machine's own accounts (the domain is ignored) and hands back
+   the account's uid as the token, which Mono's WindowsIdentity takes as a uid. */
+#include <crypt.h>
+#include <pwd.h>
+#include <shadow.h>
+#include <stdint.h>
+#include <string.h>
+
+int LogonUser(const char *user, const char *domain, const char *password, int logonType, int provider,
+              intptr_t *token)
+{
+    struct spwd *shadow = getspnam(user);
+    struct passwd *account = getpwnam(user);
+    const char *hash;
+
+    if (shadow == NULL || account == NULL || password == NULL)
+        return 0;
+    hash = crypt(password, shadow->sp_pwdp);
+    if (hash == NULL || strcmp(hash, shadow->sp_pwdp) != 0)
+        return 0;
+    *token = (intptr_t)account->pw_uid;
+    return 1;
+}
