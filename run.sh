@@ -49,6 +49,7 @@ http {
     access_log off;
     server {
         listen 127.0.0.1:$WEB_PORT;
+        charset utf-8;
         root $ROOT/src;
         location / {
             fastcgi_pass 127.0.0.1:$FASTCGI_PORT;

@@ -49,6 +49,17 @@ Public Class BackupTests
         Assert.Empty(BackupNowPage.BackupFiles())
     End Sub
 
+    ' The failed archive step leaves the host impersonating the backup account under Mono.
+    <Fact>
+    Public Sub BackupAfterFailedArchiveStepCompletes()
+        BackupNowPage.Reset("/root")
+        Assert.Equal("BackupError();", New BackupNowPage("admin").StartBackup().Last())
+        BackupNowPage.Reset()
+        Assert.Equal("BackupComplete();", New BackupNowPage("admin").StartBackup().Last())
+        Assert.True(CBool(Runs().Rows(0)("BackupStatus")))
+        Assert.Equal(2, BackupNowPage.BackupFiles().Length)
+    End Sub
+
     <Fact>
     Public Sub PurgeKeepsNewestRunsAndOtherFiles()
         BackupNowPage.Reset(backupsToKeep:=2)

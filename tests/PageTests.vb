@@ -10,6 +10,7 @@ Public Class PageTests
         BackupNowPage.Reset()
         Dim page As New BackupNowPage("admin")
         Assert.Equal(HttpStatusCode.OK, page.Response.StatusCode)
+        Assert.Equal("utf-8", page.Response.Content.Headers.ContentType.CharSet)
         Assert.Contains("class=""stLink2""", StartBackupButton(page.Html))
         Assert.Contains("startBackup(); return false;", StartBackupButton(page.Html))
         Assert.Contains(".stLink2_Disabled", page.Html)
