@@ -24,6 +24,9 @@ Partial Class admin_backups_backupnow
     dwLogonType As Integer, dwLogonProvider As Integer,
     ByRef phToken As System.IntPtr) As Integer
     End Function
+    <DllImport("kernel32", SetLastError:=True)>
+    Public Shared Function CloseHandle(handle As System.IntPtr) As Boolean
+    End Function
     Public Const LOGON32_LOGON_INTERACTIVE As Integer = 2
     Public Const LOGON32_LOGON_NETWORK As Integer = 3
     Public Const LOGON32_LOGON_BATCH As Integer = 4
@@ -170,6 +173,8 @@ Partial Class admin_backups_backupnow
         Dim DomainServerUserName() As String
         Dim BackupServiceDomain As String
         Dim BackupServiceUsername As String
+        Dim newId As WindowsIdentity = Nothing
+        Dim impersonatedUser As WindowsImpersonationContext = Nothing
 
         Try
             DomainServerUserName = Session("BackupUserName").Split(New Char() {"\"c})
@@ -177,8 +182,6 @@ Partial Class admin_backups_backupnow
             BackupServiceUsername = DomainServerUserName(1)
 
             phToken = IntPtr.Zero
-            Dim newId As WindowsIdentity = Nothing
-            Dim impersonatedUser As WindowsImpersonationContext = Nothing
             Dim PasswordstateServiceName As String = "Passwordstate Service"
 
             ' The network logon type is enough to control the local service; the archive and purge
@@ -199,7 +202,15 @@ Partial Class admin_backups_backupnow
                 impersonatedUser.Undo()
             End If
         Catch ex As Exception
+            If impersonatedUser IsNot Nothing Then
+                impersonatedUser.Undo()
+            End If
             RecordFailedBackup("Restarting Windows Service Failed. Please check the account you've specified has appropriate access rights to restart the Passwordstate Windows Service.")
+        Finally
+            If newId IsNot Nothing Then
+                newId.Dispose()
+            End If
+            CloseHandle(phToken)
         End Try
     End Sub
 
@@ -209,6 +220,8 @@ Partial Class admin_backups_backupnow
         Dim DomainServerUserName() As String
         Dim BackupServiceDomain As String
         Dim BackupServiceUsername As String
+        Dim newId As WindowsIdentity = Nothing
+        Dim impersonatedUser As WindowsImpersonationContext = Nothing
 
         Try
             Dim baseFolder As String = Path.GetFullPath(folder)
@@ -217,8 +230,6 @@ Partial Class admin_backups_backupnow
             Dim fullName As String = Path.Combine(baseFolder, archiveName)
 
             phToken = IntPtr.Zero
-            Dim newId As WindowsIdentity = Nothing
-            Dim impersonatedUser As WindowsImpersonationContext = Nothing
 
             DomainServerUserName = Session("BackupUserName").Split(New Char() {"\"c})
             BackupServiceDomain = DomainServerUserName(0)
@@ -246,7 +257,15 @@ Partial Class admin_backups_backupnow
             End If
 
         Catch ex As Exception
+            If impersonatedUser IsNot Nothing Then
+                impersonatedUser.Undo()
+            End If
             RecordFailedBackup(ex.Message)
+        Finally
+            If newId IsNot Nothing Then
+                newId.Dispose()
+            End If
+            CloseHandle(phToken)
         End Try
     End Sub
 
@@ -403,6 +422,8 @@ Partial Class admin_backups_backupnow
         Dim UserImpersonated As String
         Dim funcReturn As Integer
         Dim impersonationToken As IntPtr
+        Dim newId As WindowsIdentity = Nothing
+        Dim impersonatedUser As WindowsImpersonationContext = Nothing
 
         Try
             UserImpersonated = ""
@@ -434,8 +455,6 @@ Partial Class admin_backups_backupnow
             Next
 
             impersonationToken = IntPtr.Zero
-            Dim newId As WindowsIdentity = Nothing
-            Dim impersonatedUser As WindowsImpersonationContext = Nothing
             funcReturn = LogonUser(BackupServiceUsername, BackupServiceDomain, Session("BackupPassword"), LOGON32_LOGON_BATCH, 0, impersonationToken)
             If funcReturn <> 0 Then
                 newId = New WindowsIdentity(impersonationToken)
@@ -483,10 +502,18 @@ Partial Class admin_backups_backupnow
             ScriptManager.RegisterStartupScript(Page, [GetType](), "myJavascript", _sb.ToString(), True)
 
         Catch ex As Exception
+            If impersonatedUser IsNot Nothing Then
+                impersonatedUser.Undo()
+            End If
             Common.AddDebugInfoDataNoRedirect("Manual Backup", "An error has occurred removing old backups. Error data = " & ex.Message.ToString, "Error")
             Dim tmpError As String = LCase(ex.Message)
 
             RadAjaxManager1.Alert(tmpError)
+        Finally
+            If newId IsNot Nothing Then
+                newId.Dispose()
+            End If
+            CloseHandle(impersonationToken)
         End Try
 
     End Sub

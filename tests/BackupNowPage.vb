@@ -84,6 +84,12 @@ Public Class BackupNowPage
         Next
     End Sub
 
+    ' The FastCGI host's Uid line from /proc: "Uid:", then the real, effective, saved and file-system uid.
+    Public Shared Function HostUids() As String()
+        Dim pid As String = File.ReadAllText(IO.Path.Combine(AppContext.BaseDirectory, "../../../../.run/fastcgi.pid")).Trim()
+        Return File.ReadAllLines("/proc/" & pid & "/status").First(Function(line) line.StartsWith("Uid:")).Split(ControlChars.Tab)
+    End Function
+
     Public Shared Function BackupFiles() As String()
         Return Directory.GetFiles(BackupFolder).Select(Function(f) IO.Path.GetFileName(f)).OrderBy(Function(f) f).ToArray()
     End Function

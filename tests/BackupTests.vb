@@ -47,9 +47,12 @@ Public Class BackupTests
         Assert.Contains("Error = " & message, run("BackupDetail"))
         Assert.StartsWith(message, page.Field("BackupValid"))
         Assert.Empty(BackupNowPage.BackupFiles())
+        ' The failed step has ended the impersonation: the host is back on its own account.
+        Dim uids As String() = BackupNowPage.HostUids()
+        Assert.Equal(uids(1), uids(2))
     End Sub
 
-    ' The failed archive step leaves the host impersonating the backup account under Mono.
+    ' A failed archive step leaves nothing behind that stops the next run.
     <Fact>
     Public Sub BackupAfterFailedArchiveStepCompletes()
         BackupNowPage.Reset("/root")

@@ -1,9 +1,8 @@
 /* Stand-in for LogonUser of the Windows advapi32 library, which Mono cannot find on Linux. It checks
    the name and password against this machine's own accounts (the domain is ignored) and hands back
    the account's uid as the token, which Mono's WindowsIdentity takes as a uid. Under Mono an
-   impersonation sets the effective uid of the whole host process, and a step that fails inside one
-   leaves it in effect, so a logon first returns to the host's own account: it is checked as the host,
-   and the next Impersonate() starts from there. */
+   impersonation sets the effective uid of the whole host process, so a logon first returns to the
+   host's own account: it is checked as the host, and the next Impersonate() starts from there. */
 #include <crypt.h>
 #include <pwd.h>
 #include <shadow.h>
