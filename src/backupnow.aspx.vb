@@ -9,7 +9,7 @@ Imports System.Runtime.InteropServices
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Configuration
-Imports System.io.Compression
+Imports System.IO.Compression
 Imports System.Text
 Imports Telerik.Web.UI
 Imports System.ServiceProcess
@@ -121,7 +121,7 @@ Partial Class admin_backups_backupnow
             Common.AddDebugInfoDataNoRedirect("Manual Backup", "Stopping Passwordstate Windows Service", "Information")
             ' Failures inside are recorded through RecordFailedBackup rather than thrown, so the
             ' check below is what stops the chain.
-            RestartWindowsSerivice()
+            RestartWindowsService()
 
             If BackupValid.Text = "OK" Then
                 Common.AddDebugInfoDataNoRedirect("Manual Backup", "Starting Passwordstate Windows Service", "Information")
@@ -166,7 +166,7 @@ Partial Class admin_backups_backupnow
         End Try
     End Sub
 
-    Sub RestartWindowsSerivice()
+    Sub RestartWindowsService()
         Dim VarServerName As String = ""
         Dim funcReturn As Integer
         Dim phToken As IntPtr
@@ -274,14 +274,14 @@ Partial Class admin_backups_backupnow
         ' directory. For example, "\logs" matches both "C:\site\logs" and "C:\site\logsold". All
         ' other entries must equal the extension including the dot, e.g. ".log", and that match is
         ' case-sensitive.
-        Dim widcards As List(Of String) = exceptions.Where(Function(folder) folder.StartsWith("\") OrElse folder.StartsWith("/")).ToList()
+        Dim wildcards As List(Of String) = exceptions.Where(Function(folder) folder.StartsWith("\") OrElse folder.StartsWith("/")).ToList()
 
         If exceptions.Contains(Path.GetExtension(file)) Then
             Return True
         End If
 
-        For Each widcard As String In widcards
-            If Path.GetDirectoryName(file).Contains(widcard) Then
+        For Each wildcard As String In wildcards
+            If Path.GetDirectoryName(file).Contains(wildcard) Then
                 Return True
             End If
         Next
@@ -554,7 +554,7 @@ Partial Class admin_backups_backupnow
                 If serv.Status = ServiceControllerStatus.Running AndAlso serv.CanStop Then
                     serv.[Stop]()
                     ' WaitForStatus throws if the service has not stopped within 10 seconds. The
-                    ' rethrow reaches RestartWindowsSerivice, which records a failed restart.
+                    ' rethrow reaches RestartWindowsService, which records a failed restart.
                     serv.WaitForStatus(ServiceControllerStatus.[Stopped], TimeSpan.FromSeconds(10))
                 End If
             Catch ex As Exception
