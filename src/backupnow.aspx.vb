@@ -455,7 +455,7 @@ Partial Class admin_backups_backupnow
             Next
 
             impersonationToken = IntPtr.Zero
-            funcReturn = LogonUser(BackupServiceUsername, BackupServiceDomain, Session("BackupPassword"), LOGON32_LOGON_BATCH, 0, impersonationToken)
+            funcReturn = LogonUser(BackupServiceUsername, BackupServiceDomain, Session("BackupPassword"), LOGON32_LOGON_BATCH, LOGON32_PROVIDER_DEFAULT, impersonationToken)
             If funcReturn <> 0 Then
                 newId = New WindowsIdentity(impersonationToken)
                 impersonatedUser = newId.Impersonate()
