@@ -67,13 +67,11 @@ Partial Class admin_backups_backupnow
     End Sub
 
     Sub PopulateHiddenFields()
-        Dim BackupDT As New DataTable
-
-        BackupDT = Backup.QueryBackupSettings()
+        Dim BackupDT As DataTable = Backup.QueryBackupSettings()
         ' Redirect with endResponse False lets execution continue, so the Dispose below still
         ' runs.
         If BackupDT.Rows.Count = 0 Then
-            HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & MethodInfo.GetCurrentMethod.Name.ToString
+            HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & MethodInfo.GetCurrentMethod.Name
             Response.Redirect("/error/recordnotfound.aspx", False)
         Else
             ' With more than one settings row, the last row's values are the ones left in Session.
@@ -113,7 +111,7 @@ Partial Class admin_backups_backupnow
         ' still reads "OK". Only this first step resets it.
         BackupValid.Text = "OK"
 
-        Dim VarServerName As String = Dns.GetHostName().ToString
+        Dim VarServerName As String = Dns.GetHostName()
 
         Try
             Common.AddDebugInfoDataNoRedirect("Manual Backup", "Starting Manual Backup on Web Server '" & VarServerName & "'.", "Information")
@@ -167,7 +165,6 @@ Partial Class admin_backups_backupnow
     End Sub
 
     Sub RestartWindowsService()
-        Dim VarServerName As String = ""
         Dim funcReturn As Integer
         Dim phToken As IntPtr
         Dim DomainServerUserName() As String
@@ -290,7 +287,6 @@ Partial Class admin_backups_backupnow
 
     Protected Sub BackupDBButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BackupDBButton.Click
         Dim BackupFile As String
-        Dim result As Integer = 0
         ' BACKUP DATABASE writes this path on the SQL Server host under the SQL Server service
         ' account, not under the impersonated account. BackupFilePath must therefore be reachable
         ' and writable from there.
@@ -315,7 +311,7 @@ Partial Class admin_backups_backupnow
 
             Using SQLConnection
                 SQLConnection.Open()
-                result = commandDB.ExecuteNonQuery
+                commandDB.ExecuteNonQuery()
             End Using
 
             Common.AddDebugInfoDataNoRedirect("Manual Backup", "Finished backup of database", "Information")
@@ -333,23 +329,20 @@ Partial Class admin_backups_backupnow
 
     Sub RecordFailedBackup(ByVal ErrorMessage As String)
         Dim strSQL As String = ""
-        Dim result As Integer = 0
 
         ' OleDB command to insert a record into backups table
-        Dim VarServerName As String = Dns.GetHostName().ToString
+        Dim VarServerName As String = Dns.GetHostName()
         Common.AddDebugInfoDataNoRedirect("Manual Backup", "Error executing Manual Backup. Error data = " & ErrorMessage, "Error")
 
         ' The OLE DB provider is prepended to the SQL connection string. OLE DB binds ? parameters
         ' by position, so the AddWithValue order must match the column list, and the names are
         ' ignored.
         Using myConnection As New OleDbConnection("Provider=SQLNCLI11;" & ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
-            Dim myCmd As New OleDbCommand(strSQL, myConnection)
-
             ' Insert order follows the column list for the positional ? parameters.
             strSQL = "INSERT INTO [BackupStatus] (BackupDate, DBBackupName, WebBackupName, BackupDetail, BackupStatus) "
             strSQL = strSQL & "VALUES (?, ?, ?, ?, ?)"
 
-            myCmd = New OleDbCommand(strSQL, myConnection)
+            Dim myCmd As New OleDbCommand(strSQL, myConnection)
             myCmd.Parameters.AddWithValue("BackupDate", Common.GetCurrentDateTime())
             myCmd.Parameters.AddWithValue("DBBackupName", Session("BackupFileName") & ".bak")
             myCmd.Parameters.AddWithValue("WebBackupName", Session("BackupFileName") & ".zip")
@@ -357,7 +350,7 @@ Partial Class admin_backups_backupnow
             myCmd.Parameters.AddWithValue("BackupStatus", False)
 
             myConnection.Open()
-            result = myCmd.ExecuteNonQuery()
+            myCmd.ExecuteNonQuery()
             myConnection.Close()
         End Using
 
@@ -380,20 +373,17 @@ Partial Class admin_backups_backupnow
 
     Protected Sub RemoveOldFilesButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RemoveOldFilesButton.Click
         Dim strSQL As String = ""
-        Dim result As Integer = 0
 
         Common.AddDebugInfoDataNoRedirect("Manual Backup", "Starting removing Of old backups", "Information")
 
         ' OleDB command to insert a record into backups table
-        Dim VarServerName As String = Dns.GetHostName().ToString
+        Dim VarServerName As String = Dns.GetHostName()
 
         Using myConnection As New OleDbConnection("Provider=SQLNCLI11;" & ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
-            Dim myCmd As New OleDbCommand(strSQL, myConnection)
-
             strSQL = "INSERT INTO [BackupStatus] (BackupDate, DBBackupName, WebBackupName, BackupDetail, BackupStatus) "
             strSQL = strSQL & "VALUES (?, ?, ?, ?, ?)"
 
-            myCmd = New OleDbCommand(strSQL, myConnection)
+            Dim myCmd As New OleDbCommand(strSQL, myConnection)
             myCmd.Parameters.AddWithValue("BackupDate", Common.GetCurrentDateTime())
             myCmd.Parameters.AddWithValue("DBBackupName", Session("BackupFileName") & ".bak")
             myCmd.Parameters.AddWithValue("WebBackupName", Session("BackupFileName") & ".zip")
@@ -403,7 +393,7 @@ Partial Class admin_backups_backupnow
             myCmd.Parameters.AddWithValue("BackupStatus", True)
 
             myConnection.Open()
-            result = myCmd.ExecuteNonQuery()
+            myCmd.ExecuteNonQuery()
             myConnection.Close()
         End Using
 
@@ -419,14 +409,12 @@ Partial Class admin_backups_backupnow
         Dim BackupServiceDomain As String = DomainServerUserName(0)
         Dim BackupServiceUsername As String = DomainServerUserName(1)
         Dim strSQLSelect As String
-        Dim UserImpersonated As String
         Dim funcReturn As Integer
         Dim impersonationToken As IntPtr
         Dim newId As WindowsIdentity = Nothing
         Dim impersonatedUser As WindowsImpersonationContext = Nothing
 
         Try
-            UserImpersonated = ""
             strSQLSelect = ""
             Dim myDataSourceArguments As New DataSourceSelectArguments(Nothing)
             Dim HostsView As DataView = Nothing
@@ -434,7 +422,7 @@ Partial Class admin_backups_backupnow
 
             SqlDataSource1.ConnectionString = ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString
 
-            Dim UserCollection As New DataTable
+            Dim UserCollection As DataTable
             ' Need to figure out how many backups to actually keep for
 
             strSQLSelect = "SELECT TOP (@BackupsToKeep) * FROM [BackupStatus] WHERE BackupStatus = 1 ORDER BY BackupDate DESC"
@@ -494,7 +482,7 @@ Partial Class admin_backups_backupnow
 
             Dim VarServerName As String = ""
             Dim _sb As New StringBuilder()
-            VarServerName = Dns.GetHostName().ToString
+            VarServerName = Dns.GetHostName()
 
             Common.AddDebugInfoDataNoRedirect("Manual Backup", "Finished removing of old backups", "Information")
             Common.AddDebugInfoDataNoRedirect("Manual Backup", "Finished Manual Backup on Web Server '" & VarServerName & "'.", "Information")
@@ -505,10 +493,8 @@ Partial Class admin_backups_backupnow
             If impersonatedUser IsNot Nothing Then
                 impersonatedUser.Undo()
             End If
-            Common.AddDebugInfoDataNoRedirect("Manual Backup", "An error has occurred removing old backups. Error data = " & ex.Message.ToString, "Error")
-            Dim tmpError As String = LCase(ex.Message)
-
-            RadAjaxManager1.Alert(tmpError)
+            Common.AddDebugInfoDataNoRedirect("Manual Backup", "An error has occurred removing old backups. Error data = " & ex.Message, "Error")
+            RadAjaxManager1.Alert(LCase(ex.Message))
         Finally
             If newId IsNot Nothing Then
                 newId.Dispose()
